@@ -61,7 +61,7 @@ Public Class Browser
 
     ''' <summary>The postback target of the link with that id in the grid row that holds the text.</summary>
     Public Function LinkInRow(ByVal rowText As String, ByVal id As String) As String
-        Dim row As String = Regex.Matches(Html, "<tr.*?</tr>", RegexOptions.Singleline).Cast(Of Match).First(Function(r) r.Value.Contains(rowText)).Value
+        Dim row As String = Regex.Matches(Html, "<tr.*?</tr>", RegexOptions.Singleline).Cast(Of Match).First(Function(r) r.Value.Contains(rowText) AndAlso r.Value.Contains("$" & id)).Value
         Return Regex.Match(row, "__doPostBack\(&#39;([^&]*\$" & id & ")&#39;").Groups(1).Value
     End Function
 
