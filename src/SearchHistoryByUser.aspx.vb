@@ -56,7 +56,7 @@ Public Class Apps_SearchHistoryByUser
     Protected Sub btnlView_Click(ByVal sender As Object, ByVal e As EventArgs)
         Dim b As LinkButton = CType(sender, LinkButton)
         ' CommandArgument is passed unchanged as the shid query value.
-        Response.Redirect("~/apps/Reports/SearchHistoryItemView.aspx?shid=" & b.CommandArgument)
+        Response.Redirect("~/Apps/Reports/SearchHistoryView.aspx?shid=" & b.CommandArgument)
     End Sub
 
     ''' <summary>
