@@ -157,7 +157,6 @@ Namespace Telerik.Web.UI
     End Class
 
     ''' <summary>The grid's table: its columns, its paging and its export.</summary>
-    <ParseChildren(True)>
     Public Class GridTableView
         Private ReadOnly _grid As RadGrid
 
