@@ -288,9 +288,7 @@ Namespace Telerik.Web.UI
         End Property
 
         Public Overrides Sub DataBind()
-            Dim table As DataTable = CType(DataSource, DataTable)
-            If table.TableName = "" Then table.TableName = "Rows"
-            ViewState("Rows") = table
+            ViewState("Rows") = CType(DataSource, DataTable)
             Rebind()
         End Sub
 
