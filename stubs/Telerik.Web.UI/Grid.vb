@@ -274,16 +274,18 @@ Namespace Telerik.Web.UI
 
         Friend ReadOnly Property PageCount As Integer
             Get
-                If Not AllowPaging Then Return 1
-                Return Math.Max(1, CInt(Math.Ceiling(ShownRows().Count / PageSize)))
+                Return PageCountOf(ShownRows().Count)
             End Get
         End Property
+
+        Private Function PageCountOf(ByVal rowCount As Integer) As Integer
+            Return If(AllowPaging, Math.Max(1, CInt(Math.Ceiling(rowCount / PageSize))), 1)
+        End Function
 
         ' Column UniqueName to the text that the column's values must hold, while filtering is allowed.
         Private ReadOnly Property Filters As Hashtable
             Get
-                If ViewState("Filters") Is Nothing Then ViewState("Filters") = New Hashtable
-                Return CType(ViewState("Filters"), Hashtable)
+                Return If(CType(ViewState("Filters"), Hashtable), New Hashtable)
             End Get
         End Property
 
@@ -320,21 +322,23 @@ Namespace Telerik.Web.UI
             AddItem(table, New GridItem(GridItemType.Header))
             If AllowFilteringByColumn Then AddItem(table, New GridItem(GridItemType.FilteringItem))
             Dim shown As List(Of DataRowView) = ShownRows()
-            CurrentPageIndex = Math.Max(0, Math.Min(CurrentPageIndex, PageCount - 1))
+            Dim pages As Integer = PageCountOf(shown.Count)
+            CurrentPageIndex = Math.Max(0, Math.Min(CurrentPageIndex, pages - 1))
             Dim first As Integer = If(AllowPaging, CurrentPageIndex * PageSize, 0)
             Dim count As Integer = If(AllowPaging, Math.Min(PageSize, shown.Count - first), shown.Count)
             For i As Integer = first To first + count - 1
                 AddItem(table, New GridItem(GridItemType.Item, shown(i), i))
             Next
             If ShowFooter Then AddItem(table, New GridFooterItem)
-            If AllowPaging Then AddItem(table, New GridItem(GridItemType.Pager))
+            If AllowPaging Then AddItem(table, New GridItem(GridItemType.Pager), pages)
         End Sub
 
-        Private Sub AddItem(ByVal table As Table, ByVal item As GridItem)
+        ' A pager item gets a link to each of the pages.
+        Private Sub AddItem(ByVal table As Table, ByVal item As GridItem, Optional ByVal pages As Integer = 0)
             item.ID = "i" & table.Rows.Count
             If item.ItemType = GridItemType.Pager Then
                 Dim cell As New TableCell With {.ColumnSpan = Columns.Count}
-                For page As Integer = 1 To PageCount
+                For page As Integer = 1 To pages
                     cell.Controls.Add(New LinkButton With {.ID = "p" & page, .Text = CStr(page), .CommandName = "Page",
                                                            .CommandArgument = CStr(page), .Enabled = page <> CurrentPageIndex + 1})
                     cell.Controls.Add(New LiteralControl(" "))
