@@ -34,6 +34,7 @@ Partial Class Apps_Reports_FormsEnteredByUser
                 ' Non-admins get their own entry selected and the list disabled, so the report
                 ' stays on their own forms.
                 If u.Role.ToLower <> "admin" Then
+                    If ddlUsers.Items.FindByValue(CType(u, AspnetUser).UserID.ToString) Is Nothing Then ddlUsers.Items.Add(New ListItem(u.FullName, CType(u, AspnetUser).UserID.ToString))
                     ddlUsers.Items.FindByValue(CType(u, AspnetUser).UserID.ToString).Selected = True
                     ddlUsers.Enabled = False
                 Else

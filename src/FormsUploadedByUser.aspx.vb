@@ -35,6 +35,7 @@ Public Class Apps_Reports_FormsUploadedByUser
                 'Disable dropdown for standard users   
                 Dim currentUser As User = SessionVars.CurrentUser
                 If currentUser.Role.ToLower <> "admin" Then
+                    If ddlUsers.Items.FindByValue(CType(currentUser, AspnetUser).UserID.ToString) Is Nothing Then ddlUsers.Items.Add(New ListItem(currentUser.FullName, CType(currentUser, AspnetUser).UserID.ToString))
                     ddlUsers.Items.FindByValue(CType(currentUser, AspnetUser).UserID.ToString).Selected = True
                     ddlUsers.Enabled = False
                 Else

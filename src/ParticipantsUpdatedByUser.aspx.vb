@@ -30,6 +30,7 @@ Partial Public Class Apps_Reports_ParticipantsUpdatedByUser
                 'if the current user is not an admin, then set the value to that user and
                 'disable the control.
                 If CurrentUser.Role.ToLower <> "admin" Then
+                    If ddlUsers.Items.FindByValue(CType(CurrentUser, AspnetUser).UserID.ToString) Is Nothing Then ddlUsers.Items.Add(New ListItem(CurrentUser.FullName, CType(CurrentUser, AspnetUser).UserID.ToString))
                     ddlUsers.Items.FindByValue(CType(CurrentUser, AspnetUser).UserID.ToString).Selected = True
                     ddlUsers.Enabled = False
                 Else

@@ -22,8 +22,8 @@ Public Class Apps_SearchHistoryByUser
                 ddlUsers.DataBind()
 
                 Dim u As User = Pages.SessionVars.CurrentUser
-                ' If the current user is not in the list, nothing is selected and the grid stays
-                ' empty.
+                ' If the current user is not in the list, the grid stays empty; a non-admin's own
+                ' entry is added below.
                 Dim itemToSelect As ListItem = ddlUsers.Items.FindByValue(CType(u, AspnetUser).UserID.ToString)
                 If Not itemToSelect Is Nothing Then
                     itemToSelect.Selected = True
@@ -37,6 +37,7 @@ Public Class Apps_SearchHistoryByUser
 
                 ' The list is disabled for non-admins, so later queries use only their own id.
                 If u.Role.ToLower <> "admin" Then
+                    If itemToSelect Is Nothing Then ddlUsers.Items.Add(New ListItem(u.FullName, CType(u, AspnetUser).UserID.ToString) With {.Selected = True})
                     ddlUsers.Enabled = False
                 Else
                     ddlUsers.Enabled = True

@@ -37,6 +37,17 @@ Public Class SearchHistoryTests
     End Sub
 
     <Fact>
+    Public Sub AUserMissingFromTheListGetsOnlyTheirOwnSearches()
+        Dim clerk As Guid = NewUser("user")
+        Dim browser As Browser = New Browser().Open(Page, clerk)
+        Sql("DELETE FROM users WHERE userid = @p0", clerk)
+        Search(New Guid(Regex.Match(browser.Send(Page, Nothing).Html, "<option [^>]*value=""([^""]*)""").Groups(1).Value), 1)
+        browser.Post("", "btnDaysToGet", "Get Searches")
+        Assert.Equal(clerk.ToString(), browser.Selected("ddlUsers"))
+        Assert.DoesNotContain("Doe", browser.Text)
+    End Sub
+
+    <Fact>
     Public Sub TheViewShowsTheSearchAndPagesItsResultsEachLinkedToItsForm()
         Dim registryID As String = Nothing, withForm As Integer = NewParticipant(registryID), withoutForm As Integer = NewParticipant(registryID)
         Dim polstFormID As Integer = Sql("INSERT INTO polstform (participantid, rformstatusid) VALUES (@p0, 1) RETURNING polstformid", withForm)

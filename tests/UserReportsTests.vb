@@ -29,6 +29,21 @@ Public Class UserReportsTests
         Assert.DoesNotContain(registryID, browser.Post("", "txtDaysToGet", "4", "btnDaysToGet", "Get Report").Text)
     End Sub
 
+    <Theory>
+    <InlineData("FormsEnteredByUser.aspx")>
+    <InlineData("FormsUpdatedByUser.aspx")>
+    <InlineData("FormsUploadedByUser.aspx")>
+    <InlineData("ParticipantsUpdatedByUser.aspx")>
+    <InlineData("ArchivedRegistrants.aspx")>
+    Public Sub AUserMissingFromTheListIsLockedOnThemselves(ByVal page As String)
+        Dim clerk As Guid = NewUser("user")
+        Dim browser As Browser = New Browser().Open("/Apps/Reports/" & page, clerk)
+        Registry.Sql("DELETE FROM users WHERE userid = @p0", clerk)
+        browser.Send("/Apps/Reports/" & page, Nothing).Post("", "btnDaysToGet", "Get Report")
+        Assert.Equal(clerk.ToString(), browser.Selected("ddlUsers"))
+        Assert.DoesNotContain("Error", browser.Text)
+    End Sub
+
     <Fact>
     Public Sub FormsUpdatedViewOpensTheFormAndBackRestoresTheUser()
         Dim registryID As String = Nothing, polstFormID As Object = Nothing
