@@ -43,28 +43,28 @@ Partial Class Apps_Reports_SearchHistoryView
     '*****************************************************************************
     Private Sub BindGrid()
         Dim lReportProvider As New ReportProvider
-        Dim sheamItem As SearchHistoryItem
+        Dim lSearchHistoryItem As SearchHistoryItem
 
-        sheamItem = lReportProvider.GetSearchHistoryItem(CType(Request.Params("shid"), Integer))
+        lSearchHistoryItem = lReportProvider.GetSearchHistoryItem(CType(Request.Params("shid"), Integer))
 
-        lblFirstName.Text = sheamItem.FirstName
-        lblLastName.Text = sheamItem.LastName
-        lblMiddleName.Text = sheamItem.MiddleName
-        lblRegistryID.Text = sheamItem.RegistryID
-        lblBirthDay.Text = CType(IIf(sheamItem.BirthDay = String.Empty, "__ ", sheamItem.BirthDay), String)
-        lblBirthMonth.Text = CType(IIf(sheamItem.BirthMonth = String.Empty, "__ ", sheamItem.BirthMonth), String)
-        lblBirthYear.Text = CType(IIf(sheamItem.BirthYear = String.Empty, "__", sheamItem.BirthYear), String)
-        lblAge.Text = sheamItem.ApproxAge
-        lblGender.Text = sheamItem.GenderID
-        lblSSN.Text = sheamItem.SSN
-        lblAddress.Text = sheamItem.Address
-        lblCity.Text = sheamItem.City
-        lblCounty.Text = sheamItem.County
-        lblState.Text = sheamItem.State
-        lblZip.Text = sheamItem.Zip
+        lblFirstName.Text = lSearchHistoryItem.FirstName
+        lblLastName.Text = lSearchHistoryItem.LastName
+        lblMiddleName.Text = lSearchHistoryItem.MiddleName
+        lblRegistryID.Text = lSearchHistoryItem.RegistryID
+        lblBirthDay.Text = CType(IIf(lSearchHistoryItem.BirthDay = String.Empty, "__ ", lSearchHistoryItem.BirthDay), String)
+        lblBirthMonth.Text = CType(IIf(lSearchHistoryItem.BirthMonth = String.Empty, "__ ", lSearchHistoryItem.BirthMonth), String)
+        lblBirthYear.Text = CType(IIf(lSearchHistoryItem.BirthYear = String.Empty, "__", lSearchHistoryItem.BirthYear), String)
+        lblAge.Text = lSearchHistoryItem.ApproxAge
+        lblGender.Text = lSearchHistoryItem.GenderID
+        lblSSN.Text = lSearchHistoryItem.SSN
+        lblAddress.Text = lSearchHistoryItem.Address
+        lblCity.Text = lSearchHistoryItem.City
+        lblCounty.Text = lSearchHistoryItem.County
+        lblState.Text = lSearchHistoryItem.State
+        lblZip.Text = lSearchHistoryItem.Zip
 
         ' Bind the Radgrid
-        RadGrid1.DataSource = sheamItem.SearchResults.Tables(0)
+        RadGrid1.DataSource = lSearchHistoryItem.SearchResults.Tables(0)
         RadGrid1.DataBind()
     End Sub
 
