@@ -145,12 +145,12 @@ Partial Public Class Apps_Reports_ParticipantsUpdatedByUser
 
         If e.Item.ItemType <> Telerik.Web.UI.GridItemType.Footer Then Exit Sub
 
-        Dim uicolmerge As Telerik.Web.UI.GridFooterItem = CType(e.Item, Telerik.Web.UI.GridFooterItem)
+        Dim footerItem As Telerik.Web.UI.GridFooterItem = CType(e.Item, Telerik.Web.UI.GridFooterItem)
         Dim totalcolcount As Integer = RadGrid1.Columns.Count
-        uicolmerge.Item("tcUsername").ColumnSpan = totalcolcount
-        Dim cellindex As Integer = CType(uicolmerge.Cells.GetCellIndex(CType(uicolmerge.Item("tcUsername"), Global.System.Web.UI.WebControls.TableCell)), Integer)
-        Do While uicolmerge.Cells.Count > cellindex + 1
-            uicolmerge.Cells.RemoveAt(cellindex + 1)
+        footerItem.Item("tcUsername").ColumnSpan = totalcolcount
+        Dim cellindex As Integer = footerItem.Cells.GetCellIndex(footerItem.Item("tcUsername"))
+        Do While footerItem.Cells.Count > cellindex + 1
+            footerItem.Cells.RemoveAt(cellindex + 1)
         Loop
     End Sub
 
