@@ -109,9 +109,9 @@ Public Class Apps_Reports_ArchivedRegistrants
             footer("tcUsername").ColumnSpan = span
 
             'Remove the cells to the right of the footer information cell
-            Dim cell As Integer = footer.Cells.GetCellIndex(footer("tcUsername"))
-            While footer.Cells.Count > cell + 1
-                footer.Cells.RemoveAt(cell + 1)
+            Dim cellIndex As Integer = footer.Cells.GetCellIndex(footer("tcUsername"))
+            While footer.Cells.Count > cellIndex + 1
+                footer.Cells.RemoveAt(cellIndex + 1)
             End While
         End If
     End Sub
