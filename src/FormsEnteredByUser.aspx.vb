@@ -29,7 +29,7 @@ Partial Class Apps_Reports_FormsEnteredByUser
                 ddlUsers.Items.Insert(0, New ListItem("All Users", ""))
 
                 Dim u As User = SessionVars.CurrentUser
-                Dim i As AdvancedSearchItem
+                Dim savedSearch As AdvancedSearchItem
 
                 ' Non-admins get their own entry selected and the list disabled, so the report
                 ' stays on their own forms.
@@ -44,12 +44,12 @@ Partial Class Apps_Reports_FormsEnteredByUser
                 ' rid is set by the back link saved in btnlView_Click, so the user and day count
                 ' come back from LastAdvancedSearch.
                 If Not IsNothing(Request.Params("rid")) Then
-                    i = SessionVars.LastAdvancedSearch
+                    savedSearch = SessionVars.LastAdvancedSearch
 
-                    Dim lItem As ListItem = ddlUsers.Items.FindByValue(i.ReportUserIDToGet)
+                    Dim lItem As ListItem = ddlUsers.Items.FindByValue(savedSearch.ReportUserIDToGet)
                     ' The saved selection is skipped if that user is no longer in the list.
                     If Not lItem Is Nothing Then lItem.Selected = True
-                    txtDaysToGet.Text = CStr(i.ReportDaysToGet)
+                    txtDaysToGet.Text = CStr(savedSearch.ReportDaysToGet)
                 End If
 
                 BindData()
@@ -122,12 +122,12 @@ Partial Class Apps_Reports_FormsEnteredByUser
     ''' </summary>
     Protected Sub btnlView_Click(ByVal sender As Object, ByVal e As EventArgs)
         Dim b As LinkButton = CType(sender, LinkButton)
-        Dim ii As New AdvancedSearchItem
-        ii.BackButtonText = "Back to Report"
-        ii.NavigateBackURL = "~/Apps/Reports/FormsEnteredByUser.aspx?rid=1"
-        ii.ReportDaysToGet = CInt(txtDaysToGet.Text)
-        ii.ReportUserIDToGet = ddlUsers.SelectedValue
-        SessionVars.LastAdvancedSearch = ii
+        Dim savedSearch As New AdvancedSearchItem
+        savedSearch.BackButtonText = "Back to Report"
+        savedSearch.NavigateBackURL = "~/Apps/Reports/FormsEnteredByUser.aspx?rid=1"
+        savedSearch.ReportDaysToGet = CInt(txtDaysToGet.Text)
+        savedSearch.ReportUserIDToGet = ddlUsers.SelectedValue
+        SessionVars.LastAdvancedSearch = savedSearch
 
         Dim pp As New ParticipantProvider
         Dim ps As Participant = pp.GetParticipant(Integer.Parse(b.CommandArgument))
