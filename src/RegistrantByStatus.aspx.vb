@@ -31,7 +31,7 @@ Partial Class Apps_Reports_RegistrantByStatus
                 Dim lItem As ListItem
 
 
-                If (Not IsNothing((Request.Params("rid")))) Then
+                If Not IsNothing(Request.Params("rid")) Then
 
                     Dim lAdvancedSearchItem As AdvancedSearchItem
                     lAdvancedSearchItem = Polst.BusinessLogic.Pages.SessionVars.LastAdvancedSearch
@@ -146,7 +146,7 @@ Partial Class Apps_Reports_RegistrantByStatus
     Protected Sub RadGrid1_ItemCreated(sender As Object, e As Telerik.Web.UI.GridItemEventArgs)
         If (e.Item.ItemType = Telerik.Web.UI.GridItemType.Footer) Then
             Dim gridFooterItem As GridFooterItem = CType(e.Item, GridFooterItem)
-            Dim columnCount As Integer = (Me.RadGrid1.Columns.Count)
+            Dim columnCount As Integer = Me.RadGrid1.Columns.Count
             gridFooterItem("tcRegistryID").ColumnSpan = columnCount
             Dim cellIndex As Integer = gridFooterItem.Cells.GetCellIndex(gridFooterItem("tcRegistryID"))
             While (gridFooterItem.Cells.Count > cellIndex + 1)
