@@ -71,7 +71,7 @@ Public Class Apps_SearchHistoryByUser
         ElseIf e.Argument = "RebindAndNavigate" Then
             RadGrid1.MasterTableView.SortExpressions.Clear()
             RadGrid1.MasterTableView.GroupByExpressions.Clear()
-            ' PageCount - 1 is the last page index; with 4 pages it is 3.
+            ' PageCount - 1 is the last page index.
             RadGrid1.MasterTableView.CurrentPageIndex = RadGrid1.MasterTableView.PageCount - 1
             RadGrid1.Rebind()
         End If
